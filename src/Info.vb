@@ -18,7 +18,7 @@ Public Class Info
     End Sub
 
     Sub Infoupdate()
-        Dim temp, temp1, temp2, temp3, temp4, temp5, temp6, temp7, temp8, temp9 As Integer
+        Dim temp, temp1, temp2, temp3, firmware, temp5, temp6, temp7, temp8, temp9 As Integer
         Dim errbox As ErrorBox
         Dim rm As ResourceManager = New ResourceManager(GetType(Dictionary))
 
@@ -47,17 +47,17 @@ Public Class Info
             InfoText.Text = InfoText.Text & vbCrLf & rm.GetString("lbElSerie") & ": " & Hex(temp) & "-" & Hex(temp1) & "-" & Hex(temp2) & "-" & Hex(temp3)
         End If
 
-        If Main.IRDAReadValue(24, temp4) <> IRDAOK Then GoTo SoftFail
-        InfoText.Text = InfoText.Text & vbCrLf & "Firmware: " & Main.FirmwareToString(temp4)
+        If Main.IRDAReadValue(24, firmware) <> IRDAOK Then GoTo SoftFail
+        InfoText.Text = InfoText.Text & vbCrLf & "Firmware: " & Main.FirmwareToString(firmware)
 
-        If temp4 >= Main.Firmware_Smartcodes Then
+        If firmware >= Main.Firmware_Smartcodes Then
             If Main.IRDAReadParameter(97, temp7) <> IRDAOK Then GoTo SoftFail
             If Main.IRDAReadParameter(98, temp8) <> IRDAOK Then GoTo SoftFail
             If Main.IRDAReadParameter(99, temp9) <> IRDAOK Then GoTo SoftFail
             InfoText.Text = InfoText.Text & vbCrLf & "SMARTCODE: " & Hex(temp7) & " " & Hex(temp8) & " " & Hex(temp9)
         End If
         'Code Feature
-        If temp4 < Main.Firmware_Smartcodes Then
+        If firmware < Main.Firmware_Smartcodes Then
             If Main.IRDAReadParameter(98, temp9) <> IRDAOK Then GoTo SoftFail
             If Main.IRDAReadParameter(99, temp8) <> IRDAOK Then GoTo SoftFail
             ' Older firmware keeps the feature word as two parts: 98 is the low byte and 99 the
