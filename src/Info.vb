@@ -18,7 +18,7 @@ Public Class Info
     End Sub
 
     Sub Infoupdate()
-        Dim temp, temp1, temp2, temp3, firmware, temp5, temp6, temp7, temp8, temp9 As Integer
+        Dim serial1, serial2, serial3, serial4, firmware, temp5, temp6, temp7, temp8, temp9 As Integer
         Dim errbox As ErrorBox
         Dim rm As ResourceManager = New ResourceManager(GetType(Dictionary))
 
@@ -37,14 +37,14 @@ Public Class Info
         InfoText.Text = InfoText.Text & vbCrLf & rm.GetString("lbElFabNr") & ": " & Format(temp8, "00000")
         InfoText.Text += " " & Format(temp9, "00000")
 
-        If Main.IRDAReadParameter(48, temp) <> IRDAOK Then GoTo SoftFail
-        If Main.IRDAReadParameter(49, temp1) <> IRDAOK Then GoTo SoftFail
-        If Main.IRDAReadParameter(58, temp2) <> IRDAOK Then GoTo SoftFail
-        If Main.IRDAReadParameter(59, temp3) <> IRDAOK Then GoTo SoftFail
+        If Main.IRDAReadParameter(48, serial1) <> IRDAOK Then GoTo SoftFail
+        If Main.IRDAReadParameter(49, serial2) <> IRDAOK Then GoTo SoftFail
+        If Main.IRDAReadParameter(58, serial3) <> IRDAOK Then GoTo SoftFail
+        If Main.IRDAReadParameter(59, serial4) <> IRDAOK Then GoTo SoftFail
         ' The serial line is shown only when all four parts are nonzero. A single zero part hides
         ' the whole line.
-        If temp <> 0 And temp1 <> 0 And temp2 <> 0 And temp3 <> 0 Then
-            InfoText.Text = InfoText.Text & vbCrLf & rm.GetString("lbElSerie") & ": " & Hex(temp) & "-" & Hex(temp1) & "-" & Hex(temp2) & "-" & Hex(temp3)
+        If serial1 <> 0 And serial2 <> 0 And serial3 <> 0 And serial4 <> 0 Then
+            InfoText.Text = InfoText.Text & vbCrLf & rm.GetString("lbElSerie") & ": " & Hex(serial1) & "-" & Hex(serial2) & "-" & Hex(serial3) & "-" & Hex(serial4)
         End If
 
         If Main.IRDAReadValue(24, firmware) <> IRDAOK Then GoTo SoftFail
