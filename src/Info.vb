@@ -18,7 +18,7 @@ Public Class Info
     End Sub
 
     Sub Infoupdate()
-        Dim serial1, serial2, serial3, serial4, firmware, temp5, temp6, temp7, temp8, temp9 As Integer
+        Dim serial1, serial2, serial3, serial4, firmware, temp7, temp8, temp9 As Integer
         Dim errbox As ErrorBox
         Dim rm As ResourceManager = New ResourceManager(GetType(Dictionary))
 
